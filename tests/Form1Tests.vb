@@ -1,0 +1,65 @@
+Public Class Form1Tests
+    Inherits TestEnvironment
+
+    <Fact>
+    Public Sub StartShowsStoredStringsAndDisablesSavingWhenOneIsEmpty()
+        Using lForm As Form1 = OpenForm()
+            Assert.Equal("Clinic Setup Helper", lForm.Text)
+            Assert.Equal("Data Source=clinic", lForm.TextBoxStoredClinicConnectionString.Text)
+            Assert.Equal("", lForm.TextBoxStoredBinariesConnectionString.Text)
+            Assert.False(lForm.ButtonSaveStoredToRegistry.Enabled)
+            Assert.False(lForm.CheckBoxAutomaticallySave.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RegistryStringsComeFromTheNewerVersionDecrypted()
+        Using lForm As Form1 = OpenForm()
+            Assert.Equal("Not Found", lForm.TextBoxRegistryClinicConnectionString.Text)
+            Assert.Equal("Not Found", lForm.TextBoxRegistryBinariesConnectionString.Text)
+            Assert.False(lForm.ButtonSaveRegistryToStored.Enabled)
+
+            WriteRegistry(My.Computer.Registry.CurrentUser, "ClinicConnectionString", "user clinic", New Date(2026, 1, 1, 10, 0, 0))
+            WriteRegistry(My.Computer.Registry.LocalMachine, "ClinicConnectionString", "machine clinic", New Date(2026, 2, 1, 10, 0, 0))
+            WriteRegistry(My.Computer.Registry.CurrentUser, "BinariesConnectionString", "user binaries", New Date(2026, 3, 1, 10, 0, 0))
+            WriteRegistry(My.Computer.Registry.LocalMachine, "BinariesConnectionString", "machine binaries", New Date(2026, 2, 1, 10, 0, 0))
+            Run(lForm, "LoadData")
+
+            Assert.Equal("machine clinic", lForm.TextBoxRegistryClinicConnectionString.Text)
+            Assert.Equal("user binaries", lForm.TextBoxRegistryBinariesConnectionString.Text)
+            Assert.True(lForm.ButtonSaveRegistryToStored.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AutomaticallySaveHidesManualButtonsAndIsRestoredAtStart()
+        Using lForm As Form1 = OpenForm()
+            lForm.CheckBoxAutomaticallySave.Checked = True
+            Assert.False(lForm.ButtonEditClinicCon.Visible)
+            Assert.False(lForm.ButtonEditBinCon.Visible)
+            Assert.False(lForm.ButtonSaveRegistryToStored.Visible)
+            Assert.False(lForm.ButtonSaveStoredToRegistry.Visible)
+            Assert.Equal("True", ReadConfig().AppSettings.Settings("AutomaticallySave").Value)
+        End Using
+        Using lForm As Form1 = OpenForm()
+            Assert.True(lForm.CheckBoxAutomaticallySave.Checked)
+            Assert.False(lForm.ButtonSaveStoredToRegistry.Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DetectionShowsTheInstalledClinic()
+        Using lForm As Form1 = OpenForm()
+            Assert.Equal("Clinic not installed. Installation not found. ", lForm.LabelUnistalInstallInfo.Text)
+            Assert.Equal("Install Clinic", lForm.ButtonUnistallInstall.Text)
+            Assert.False(lForm.ButtonUnistallInstall.Enabled)
+
+            RegisterProduct("{11111111-2222-3333-4444-555555555555}", "Clinic", "1.2.3")
+            Run(lForm, "DetectinstalledClinicAndInstallationFile")
+
+            Assert.Equal("Unistall version: 1.2.3. Installation not found. ", lForm.LabelUnistalInstallInfo.Text)
+            Assert.Equal("Uninstall And Install Clinic ", lForm.ButtonUnistallInstall.Text)
+        End Using
+    End Sub
+
+End Class

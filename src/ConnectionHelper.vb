@@ -76,7 +76,7 @@ Public Class ConnectionHelper
         End If
         Dim User = My.Computer.Registry.CurrentUser.CreateSubKey(cRegistryKeyPath)
         User.SetValue(cClinicConnectionStringKey, connectionString, RegistryValueKind.String)
-        User.SetValue(cClinicConnectionStringVersionKey, Date.Now, RegistryValueKind.String)
+        User.SetValue(cClinicConnectionStringVersionKey, Date.Now.ToString(), RegistryValueKind.String)
     End Sub
 
     Public Shared Function EncryptConnectionString(ByVal pConnectionString As String) As String
@@ -94,7 +94,7 @@ Public Class ConnectionHelper
         End If
         Dim User = My.Computer.Registry.CurrentUser.CreateSubKey(cRegistryKeyPath)
         User.SetValue(cBinariesConnectionStringKey, connectionString, RegistryValueKind.String)
-        User.SetValue(cBinariesConnectionStringVersionKey, Date.Now, RegistryValueKind.String)
+        User.SetValue(cBinariesConnectionStringVersionKey, Date.Now.ToString(), RegistryValueKind.String)
     End Sub
 
 End Class

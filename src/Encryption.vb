@@ -185,7 +185,7 @@ Public Class Encryption
         fMelrevoProEncrypt = fMelrevoProSubCrypt(enc)
 
         'Base64 Translation
-        Dim base As Byte() = System.Text.Encoding.Default.GetBytes(fMelrevoProEncrypt.ToCharArray())
+        Dim base As Byte() = System.Text.Encoding.GetEncoding(Globalization.CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetBytes(fMelrevoProEncrypt.ToCharArray())
         fMelrevoProEncrypt = Convert.ToBase64String(base)
 
     End Function

@@ -47,7 +47,12 @@ Public Class Form1
 
             Dim cs As ConnectionStringSettings
 
-            cs = System.Configuration.ConfigurationManager. _
+            Dim config As System.Configuration.Configuration
+            config = System.Configuration.ConfigurationManager. _
+            OpenExeConfiguration(System.Configuration.ConfigurationUserLevel. _
+                None)
+
+            cs = config.ConnectionStrings. _
                 ConnectionStrings("ClinicConnectionString")
             If Not cs Is Nothing Then
                 TextBoxStoredClinicConnectionString.Text = cs. _
@@ -56,7 +61,7 @@ Public Class Form1
                 TextBoxStoredClinicConnectionString.Text = "Not Found"
             End If
 
-            cs = System.Configuration.ConfigurationManager. _
+            cs = config.ConnectionStrings. _
                 ConnectionStrings("BinariesConnectionString")
             If Not cs Is Nothing Then
                 TextBoxStoredBinariesConnectionString.Text = cs. _
@@ -79,11 +84,6 @@ Public Class Form1
                 ButtonSaveStoredToRegistry.Enabled = True
                 CheckBoxAutomaticallySave.Enabled = True
             End If
-
-            Dim config As System.Configuration.Configuration
-            config = System.Configuration.ConfigurationManager. _
-            OpenExeConfiguration(System.Configuration.ConfigurationUserLevel. _
-                None)
 
             ' A missing "AutomaticallySave" key gives Nothing, and a value that is not "True" or
             ' "False" makes Boolean.Parse throw. Both end in the catch below. Setting Checked to a
@@ -129,8 +129,8 @@ Public Class Form1
                 TextBoxRegistryBinariesConnectionString.Text
 
             config.Save(ConfigurationSaveMode.Modified, True)
-            ' ConfigurationManager caches sections. Without a refresh, LoadData would still show
-            ' the values from before the save.
+            ' ConfigurationManager caches sections; the refresh lets it see the saved values.
+            ' LoadData opens the config file anew, so it shows them either way.
             System.Configuration.ConfigurationManager. _
                 RefreshSection("connectionStrings")
             LoadData()

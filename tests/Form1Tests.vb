@@ -32,6 +32,37 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub SaveStoredToRegistryWritesBothStringsWithTheirVersions()
+        WriteConfig("Data Source=clinic", "Data Source=binaries", False)
+        Using lForm As Form1 = OpenForm()
+            Run(lForm, "SaveStoredToRegistry")
+
+            Dim lKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey(cRegistryKeyPath)
+            Assert.Equal("Data Source=clinic", lKey.GetValue("ClinicConnectionString"))
+            Assert.Equal("Data Source=binaries", lKey.GetValue("BinariesConnectionString"))
+            Assert.NotEqual(Date.MinValue, Parser.TryParseDate(CStr(lKey.GetValue("ClinicConnectionStringVersion")), Date.MinValue))
+            Assert.NotEqual(Date.MinValue, Parser.TryParseDate(CStr(lKey.GetValue("BinariesConnectionStringVersion")), Date.MinValue))
+            Assert.Equal("Data Source=clinic", lForm.TextBoxRegistryClinicConnectionString.Text)
+            Assert.Equal("Data Source=binaries", lForm.TextBoxRegistryBinariesConnectionString.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SaveRegistryToStoredWritesTheConfigFileAndShowsIt()
+        WriteRegistry(My.Computer.Registry.CurrentUser, "ClinicConnectionString", "registry clinic", Date.Now)
+        WriteRegistry(My.Computer.Registry.CurrentUser, "BinariesConnectionString", "registry binaries", Date.Now)
+        Using lForm As Form1 = OpenForm()
+            Run(lForm, "SaveRegistryToStored")
+
+            Dim lConfig As System.Configuration.Configuration = ReadConfig()
+            Assert.Equal("registry clinic", lConfig.ConnectionStrings.ConnectionStrings("ClinicConnectionString").ConnectionString)
+            Assert.Equal("registry binaries", lConfig.ConnectionStrings.ConnectionStrings("BinariesConnectionString").ConnectionString)
+            Assert.Equal("registry clinic", lForm.TextBoxStoredClinicConnectionString.Text)
+            Assert.Equal("registry binaries", lForm.TextBoxStoredBinariesConnectionString.Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AutomaticallySaveHidesManualButtonsAndIsRestoredAtStart()
         Using lForm As Form1 = OpenForm()
             lForm.CheckBoxAutomaticallySave.Checked = True

@@ -304,10 +304,10 @@ Public Class Form1
                                  "/".ToCharArray)(1).Split("I{".ToCharArray)(2)
 
 
-            ' The executable is everything before the first "/". With UseShellExecute False this
-            ' must name a file that can be started directly.
+            ' The executable is everything before the first "/", without the space before it.
+            ' With UseShellExecute False this must name a file that can be started directly.
             process.StartInfo.FileName = vProgramInfo.UninstallString.Split(
-                                       "/".ToCharArray)(0)
+                                       "/".ToCharArray)(0).Trim()
             process.StartInfo.Arguments = vInsString
             process.StartInfo.UseShellExecute = False
 

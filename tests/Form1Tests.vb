@@ -85,11 +85,38 @@ Public Class Form1Tests
             Assert.Equal("Install Clinic", lForm.ButtonUnistallInstall.Text)
             Assert.False(lForm.ButtonUnistallInstall.Enabled)
 
-            RegisterProduct("{11111111-2222-3333-4444-555555555555}", "Clinic", "1.2.3")
+            RegisterProduct("{11111111-2222-3333-4444-555555555555}", "TorriTix Clinic", "1.0.0")
             Run(lForm, "DetectinstalledClinicAndInstallationFile")
+            Assert.Equal("Unistall version: 1.0.0. Installation not found. ", lForm.LabelUnistalInstallInfo.Text)
 
+            RegisterProduct("{22222222-2222-3333-4444-555555555555}", "Clinic", "1.2.3")
+            Run(lForm, "DetectinstalledClinicAndInstallationFile")
             Assert.Equal("Unistall version: 1.2.3. Installation not found. ", lForm.LabelUnistalInstallInfo.Text)
             Assert.Equal("Uninstall And Install Clinic ", lForm.ButtonUnistallInstall.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DetectionReadsTheVersionOfTheOnePackageBesideTheProgram()
+        MakePackage("Clinic-2.1.0.msi", "{33333333-2222-3333-4444-555555555555}", "2.1.0")
+        Using lForm As Form1 = OpenForm()
+            Assert.Equal("Clinic not installed. Install: Clinic-2.1.0.msi, version: 2.1.0. ", lForm.LabelUnistalInstallInfo.Text)
+            Assert.True(lForm.ButtonUnistallInstall.Enabled)
+
+            MakePackage("Clinic-2.2.0.msi", "{44444444-2222-3333-4444-555555555555}", "2.2.0")
+            Run(lForm, "DetectinstalledClinicAndInstallationFile")
+            Assert.Equal("Clinic not installed. Found more than one installation. ", lForm.LabelUnistalInstallInfo.Text)
+            Assert.False(lForm.ButtonUnistallInstall.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UninstallationRemovesTheProductThroughMsiExec()
+        RegisterProduct("{55555555-2222-3333-4444-555555555555}", "Clinic", "1.2.3")
+        Using lForm As Form1 = OpenForm()
+            Run(lForm, "StartUninstallation")
+            Run(lForm, "DetectinstalledClinicAndInstallationFile")
+            Assert.Equal("Clinic not installed. Installation not found. ", lForm.LabelUnistalInstallInfo.Text)
         End Using
     End Sub
 

@@ -48,6 +48,21 @@ Public MustInherit Class TestEnvironment
         lKey.SetValue("DisplayName", pDisplayName)
         lKey.SetValue("DisplayVersion", pDisplayVersion)
         lKey.SetValue("UninstallString", "MsiExec.exe /I" & pProductCode)
+        ' MsiExec.exe, another process, reads the registry from the disk.
+        lKey.Flush()
+    End Sub
+
+    ''' <summary>Makes a package with msibuild beside the program, with these properties.</summary>
+    Protected Shared Sub MakePackage(ByVal pFileName As String, ByVal pProductCode As String, ByVal pProductVersion As String)
+        Dim lArguments As String = String.Format("""{0}"" -q ""CREATE TABLE `Property` (`Property` CHAR(72) NOT NULL, `Value` LONGCHAR NOT NULL PRIMARY KEY `Property`)""",
+                                                 IO.Path.Combine(Application.StartupPath, pFileName))
+        For Each lProperty As String() In {({"ProductCode", pProductCode}), ({"ProductName", "Clinic"}), ({"ProductVersion", pProductVersion})}
+            lArguments &= String.Format(" -q ""INSERT INTO `Property` (`Property`, `Value`) VALUES ('{0}', '{1}')""", lProperty(0), lProperty(1))
+        Next
+        Using lProcess As Process = Process.Start(New ProcessStartInfo("msibuild", lArguments) With {.UseShellExecute = False})
+            lProcess.WaitForExit()
+            Assert.Equal(0, lProcess.ExitCode)
+        End Using
     End Sub
 
     ''' <summary>Shows a new Form1, which runs Form1_Load.</summary>

@@ -23,7 +23,7 @@ Public Class Form1Tests
             WriteRegistry(My.Computer.Registry.LocalMachine, "ClinicConnectionString", "machine clinic", New Date(2026, 2, 1, 10, 0, 0))
             WriteRegistry(My.Computer.Registry.CurrentUser, "BinariesConnectionString", "user binaries", New Date(2026, 3, 1, 10, 0, 0))
             WriteRegistry(My.Computer.Registry.LocalMachine, "BinariesConnectionString", "machine binaries", New Date(2026, 2, 1, 10, 0, 0))
-            Run(lForm, "LoadData")
+            Run(lForm, "LinkLabelRefresh_LinkClicked", lForm.LinkLabelRefresh, Nothing)
 
             Assert.Equal("machine clinic", lForm.TextBoxRegistryClinicConnectionString.Text)
             Assert.Equal("user binaries", lForm.TextBoxRegistryBinariesConnectionString.Text)

@@ -72,9 +72,9 @@ Public MustInherit Class TestEnvironment
         Return lForm
     End Function
 
-    ''' <summary>Runs a private method of the form, such as the one that a confirmed Yes runs.</summary>
-    Protected Shared Sub Run(ByVal pForm As Form1, ByVal pMethod As String)
-        GetType(Form1).GetMethod(pMethod, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(pForm, Nothing)
+    ''' <summary>Runs a private method of the form, such as an event handler or what a confirmed Yes runs.</summary>
+    Protected Shared Sub Run(ByVal pForm As Form1, ByVal pMethod As String, ByVal ParamArray pArguments As Object())
+        GetType(Form1).GetMethod(pMethod, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(pForm, pArguments)
     End Sub
 
 End Class

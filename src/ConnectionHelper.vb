@@ -29,31 +29,31 @@ Public Class ConnectionHelper
     End Function
 
     Public Shared Function LoadConnectionStringFromCurrentUserOrLocalMachine(ByVal pConnectionValueKey As String, ByVal pVersionValueKey As String) As String
-        Dim lCurrentUserRegSubKey As RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey(cRegistryKeyPath, False)
-        Dim lLocalMachineRegistrySubKey As RegistryKey = My.Computer.Registry.LocalMachine.OpenSubKey(cRegistryKeyPath, RegistryKeyPermissionCheck.Default, Security.AccessControl.RegistryRights.ExecuteKey)
+        Using lCurrentUserRegSubKey As RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey(cRegistryKeyPath, False), _
+                lLocalMachineRegistrySubKey As RegistryKey = My.Computer.Registry.LocalMachine.OpenSubKey(cRegistryKeyPath, RegistryKeyPermissionCheck.Default, Security.AccessControl.RegistryRights.ExecuteKey)
 
-        If lCurrentUserRegSubKey Is Nothing OrElse lCurrentUserRegSubKey.GetValue(pConnectionValueKey) Is Nothing Then
-            If lLocalMachineRegistrySubKey IsNot Nothing Then
-                Return CStr(lLocalMachineRegistrySubKey.GetValue(pConnectionValueKey))
+            If lCurrentUserRegSubKey Is Nothing OrElse lCurrentUserRegSubKey.GetValue(pConnectionValueKey) Is Nothing Then
+                If lLocalMachineRegistrySubKey IsNot Nothing Then
+                    Return CStr(lLocalMachineRegistrySubKey.GetValue(pConnectionValueKey))
+                End If
             End If
-        End If
-        If lCurrentUserRegSubKey IsNot Nothing Then
-            If lLocalMachineRegistrySubKey Is Nothing OrElse lLocalMachineRegistrySubKey.GetValue(pConnectionValueKey) Is Nothing Then
+            If lCurrentUserRegSubKey IsNot Nothing Then
+                If lLocalMachineRegistrySubKey Is Nothing OrElse lLocalMachineRegistrySubKey.GetValue(pConnectionValueKey) Is Nothing Then
+                    Return CStr(lCurrentUserRegSubKey.GetValue(pConnectionValueKey))
+                End If
+            End If
+            If lCurrentUserRegSubKey Is Nothing AndAlso lLocalMachineRegistrySubKey Is Nothing Then
+                Return String.Empty
+            End If
+
+            Dim currentUserVersion As Date = Parser.TryParseDate(CStr(lCurrentUserRegSubKey.GetValue(pVersionValueKey)), Nothing)
+            Dim LocalMachineVersion As Date = Parser.TryParseDate(CStr(lLocalMachineRegistrySubKey.GetValue(pVersionValueKey)), Nothing)
+            If LocalMachineVersion > currentUserVersion Then
+                Return CStr(lLocalMachineRegistrySubKey.GetValue(pConnectionValueKey))
+            Else
                 Return CStr(lCurrentUserRegSubKey.GetValue(pConnectionValueKey))
             End If
-        End If
-        If lCurrentUserRegSubKey Is Nothing AndAlso lLocalMachineRegistrySubKey Is Nothing Then
-            Return String.Empty
-        End If
-
-        Dim currentUserVersion As Date = Parser.TryParseDate(CStr(lCurrentUserRegSubKey.GetValue(pVersionValueKey)), Nothing)
-        Dim LocalMachineVersion As Date = Parser.TryParseDate(CStr(lLocalMachineRegistrySubKey.GetValue(pVersionValueKey)), Nothing)
-        If LocalMachineVersion > currentUserVersion Then
-            Return CStr(lLocalMachineRegistrySubKey.GetValue(pConnectionValueKey))
-        Else
-            Return CStr(lCurrentUserRegSubKey.GetValue(pConnectionValueKey))
-        End If
-
+        End Using
     End Function
 
     Public Shared Function DecryptConnectionString(ByVal pConnectionString As String) As String
@@ -77,6 +77,7 @@ Public Class ConnectionHelper
         Dim User = My.Computer.Registry.CurrentUser.CreateSubKey(cRegistryKeyPath)
         User.SetValue(cClinicConnectionStringKey, connectionString, RegistryValueKind.String)
         User.SetValue(cClinicConnectionStringVersionKey, Date.Now.ToString(), RegistryValueKind.String)
+        User.Close()
     End Sub
 
     Public Shared Function EncryptConnectionString(ByVal pConnectionString As String) As String
@@ -95,6 +96,7 @@ Public Class ConnectionHelper
         Dim User = My.Computer.Registry.CurrentUser.CreateSubKey(cRegistryKeyPath)
         User.SetValue(cBinariesConnectionStringKey, connectionString, RegistryValueKind.String)
         User.SetValue(cBinariesConnectionStringVersionKey, Date.Now.ToString(), RegistryValueKind.String)
+        User.Close()
     End Sub
 
 End Class

@@ -192,6 +192,7 @@ Public Class Form1
             process.StartInfo.FileName = vMSI
             process.Start()
             process.WaitForExit()
+            process.Dispose()
         Catch ex As Exception
             MessageBox.Show(ex.ToString(), "Exception", MessageBoxButtons.OK, _
                                                                MessageBoxIcon.Error)
@@ -313,6 +314,7 @@ Public Class Form1
 
             process.Start()
             process.WaitForExit()
+            process.Dispose()
 
         Catch ex As Exception
             MessageBox.Show(ex.ToString(), "Exception", MessageBoxButtons.OK,
@@ -480,15 +482,24 @@ Public Class Form1
 
 
 
+        Try
             Dim config As System.Configuration.Configuration =
                 System.Configuration.ConfigurationManager.
                     OpenExeConfiguration(
                         System.Configuration.ConfigurationUserLevel.None)
 
-            config.AppSettings.Settings(
-                "AutomaticallySave").Value = CStr(CheckBoxAutomaticallySave.Checked)
+            If config.AppSettings.Settings("AutomaticallySave") Is Nothing Then
+                config.AppSettings.Settings.Add(
+                    "AutomaticallySave", CStr(CheckBoxAutomaticallySave.Checked))
+            Else
+                config.AppSettings.Settings(
+                    "AutomaticallySave").Value = CStr(CheckBoxAutomaticallySave.Checked)
+            End If
 
             config.Save(ConfigurationSaveMode.Modified, True)
-
+        Catch ex As Exception
+            MessageBox.Show(ex.ToString(), "Exception", MessageBoxButtons.OK, _
+                                                MessageBoxIcon.Error)
+        End Try
     End Sub
 End Class

@@ -75,6 +75,11 @@ Public Class Form1Tests
         Using lForm As Form1 = OpenForm()
             Assert.True(lForm.CheckBoxAutomaticallySave.Checked)
             Assert.False(lForm.ButtonSaveStoredToRegistry.Visible)
+
+            ' A config file without the setting gets it back when the box is changed.
+            IO.File.WriteAllText(ReadConfig().FilePath, "<configuration />")
+            lForm.CheckBoxAutomaticallySave.Checked = False
+            Assert.Equal("False", ReadConfig().AppSettings.Settings("AutomaticallySave").Value)
         End Using
     End Sub
 

@@ -18,19 +18,21 @@ Public Class InstallationHelper
     ''' </summary>
     Public Shared Function IsApplictionInstalled(ByVal pDisplayName As String) As ProgramInfo
         IsApplictionInstalled = New ProgramInfo
-        Dim lUninstallKey As RegistryKey = My.Computer.Registry.LocalMachine.OpenSubKey(cUninstallKeyPath, False)
-        If lUninstallKey Is Nothing Then
-            Exit Function
-        End If
-        For Each lProductKeyName As String In lUninstallKey.GetSubKeyNames()
-            Dim lProductKey As RegistryKey = lUninstallKey.OpenSubKey(lProductKeyName, False)
-            If lProductKey IsNot Nothing AndAlso CStr(lProductKey.GetValue(cDisplayNameKey)) = pDisplayName Then
-                IsApplictionInstalled.ProgramIsInstalled = True
-                IsApplictionInstalled.DisplayVersion = CStr(lProductKey.GetValue(cDisplayVersionKey, String.Empty))
-                IsApplictionInstalled.UninstallString = CStr(lProductKey.GetValue(cUninstallStringKey, String.Empty))
+        Using lUninstallKey As RegistryKey = My.Computer.Registry.LocalMachine.OpenSubKey(cUninstallKeyPath, False)
+            If lUninstallKey Is Nothing Then
                 Exit Function
             End If
-        Next
+            For Each lProductKeyName As String In lUninstallKey.GetSubKeyNames()
+                Using lProductKey As RegistryKey = lUninstallKey.OpenSubKey(lProductKeyName, False)
+                    If lProductKey IsNot Nothing AndAlso CStr(lProductKey.GetValue(cDisplayNameKey)) = pDisplayName Then
+                        IsApplictionInstalled.ProgramIsInstalled = True
+                        IsApplictionInstalled.DisplayVersion = CStr(lProductKey.GetValue(cDisplayVersionKey, String.Empty))
+                        IsApplictionInstalled.UninstallString = CStr(lProductKey.GetValue(cUninstallStringKey, String.Empty))
+                        Exit Function
+                    End If
+                End Using
+            Next
+        End Using
     End Function
 
     ''' <summary>

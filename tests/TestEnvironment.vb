@@ -6,8 +6,8 @@ Imports Microsoft.Win32
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Puts the registry, the config file (Tests.dll.config) and the program's folder in a known
-''' state before each test, and opens Form1 as the program does.
+''' Puts the registry, the config file that OpenExeConfiguration opens and the program's folder
+''' in a known state before each test, and opens Form1 as the program does.
 ''' </summary>
 Public MustInherit Class TestEnvironment
     Protected Const cRegistryKeyPath As String = "Software\TorriTix\Clinic"
